@@ -40,6 +40,71 @@ Partial Public Class AudioPlayer
     Private AudioObjects() As AudioPlayer.AudioObject
 
     ''' <summary>
+    ''' Makes the shared device when it is Nothing, sets its cooperative level for MainFormHandle and
+    ''' builds the effect chain that every new buffer takes, with each effect's place in it. With the
+    ''' device already set and no ResetDevice, it just returns True. A bank that was never made is
+    ''' left empty, so the first object appended takes slot 0.
+    ''' </summary>
+    Private Function dxSndDeviceInit(ByVal MainFormHandle As IntPtr, Optional ByVal ResetDevice As Boolean = False) As Boolean
+        'Creates the initial DX DirectSound sound device
+        On Error GoTo EndWithError
+        If Me.dxSndDeviceIsSet And Not (ResetDevice) Then
+            dxSndDeviceInit = True
+            Exit Function
+        End If
+        If Me.dxSndDevice Is Nothing Then
+            Me.dxSndDevice = New Microsoft.DirectX.DirectSound.Device
+        End If
+        Me.dxSndDevice.SetCooperativeLevel(MainFormHandle, Microsoft.DirectX.DirectSound.CooperativeLevel.Priority)
+        Me.dxOwnerHandle = MainFormHandle
+
+        'Place each supported effect processor in the chain
+        Me.dxFxChainIndexChorus = 0
+        Me.dxFxChainIndexCompressor = 1
+        Me.dxFxChainIndexCruncher = 2
+        Me.dxFxChainIndexDelay = 3
+        Me.dxFxChainIndexEqualizer01 = 4
+        Me.dxFxChainIndexEqualizer02 = 5
+        Me.dxFxChainIndexEqualizer03 = 6
+        Me.dxFxChainIndexEqualizer04 = 7
+        Me.dxFxChainIndexEqualizer05 = 8
+        Me.dxFxChainIndexEqualizer06 = 9
+        Me.dxFxChainIndexEqualizer07 = 10
+        Me.dxFxChainIndexEqualizer08 = 11
+        Me.dxFxChainIndexEqualizer09 = 12
+        Me.dxFxChainIndexEqualizer10 = 13
+        Me.dxFxChainIndexFlanger = 14
+        Me.dxFxChainIndexReverb = 15
+        Me.dxFxChainIndexSuperverb = 16
+        ReDim Me.dxFxChain(16)
+        Me.dxFxChain(Me.dxFxChainIndexChorus).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardChorusGuid
+        Me.dxFxChain(Me.dxFxChainIndexCompressor).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardCompressorGuid
+        Me.dxFxChain(Me.dxFxChainIndexCruncher).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardDistortionGuid
+        Me.dxFxChain(Me.dxFxChainIndexDelay).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardEchoGuid
+        For CountX As Integer = Me.dxFxChainIndexEqualizer01 To Me.dxFxChainIndexEqualizer10
+            'One parametric equalizer for each of the ten bands
+            Me.dxFxChain(CountX).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardParamEqGuid
+        Next CountX
+        Me.dxFxChain(Me.dxFxChainIndexFlanger).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardFlangerGuid
+        Me.dxFxChain(Me.dxFxChainIndexReverb).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardWavesReverbGuid
+        Me.dxFxChain(Me.dxFxChainIndexSuperverb).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardInteractive3DLevel2ReverbGuid
+        Me.dxCanUseEffects = True
+        Me.dxSndDeviceIsSet = True
+
+        If Me.AudioObjects Is Nothing Then
+            'An empty bank: UBound is -1 until the first object is appended
+            ReDim Me.AudioObjects(-1)
+        End If
+
+        dxSndDeviceInit = True
+        Exit Function
+EndWithError:
+        On Error GoTo 0
+        dxSndDeviceInit = False
+        Exit Function
+    End Function
+
+    ''' <summary>
     ''' Disposes the shared device and clears the flags that depend on it. AudioObjectDestroy
     ''' disposes every secondary buffer before calling this. With the device already Nothing, it
     ''' just returns True.
