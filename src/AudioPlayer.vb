@@ -2284,70 +2284,70 @@ EndWithError:
                     If Me.dxFxChainIndexEqualizer01 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer01).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand02
                     If Me.dxFxChainIndexEqualizer02 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer02).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand03
                     If Me.dxFxChainIndexEqualizer03 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer03).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand04
                     If Me.dxFxChainIndexEqualizer04 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer04).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand05
                     If Me.dxFxChainIndexEqualizer05 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer05).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand06
                     If Me.dxFxChainIndexEqualizer06 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer06).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand07
                     If Me.dxFxChainIndexEqualizer07 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer07).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand08
                     If Me.dxFxChainIndexEqualizer08 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer08).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand09
                     If Me.dxFxChainIndexEqualizer09 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer09).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
                 Case AudioFxEqualizerBand.EqBand10
                     If Me.dxFxChainIndexEqualizer10 >= 0 Then
                         dxFxEqualizerParamsGet = CType(DirectSoundBuffer.GetEffects(Me.dxFxChainIndexEqualizer10).AllParameters, Microsoft.DirectX.DirectSound.EffectsParamEq)
                         'Return the current FX
-                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, CType(CInt(ReturnDefaultParameters), AudioFxEqualizerBand), False)
+                        dxFxEqualizerParamsRestrict(dxFxEqualizerParamsGet, EqualizerBand, ReturnDefaultParameters)
                         Exit Function
                     End If
             End Select
@@ -2786,7 +2786,7 @@ EndWithError:
         'Restrict the ranes of the FX settings
         On Error GoTo EndWithError
         If ResetToDefault Then
-            Dim FxSuperverb As Microsoft.DirectX.DirectSound.Interactive3DLevel2ReverbEffect = Nothing
+            Dim FxSuperverb As New Microsoft.DirectX.DirectSound.Interactive3DLevel2ReverbEffect
             FxSuperverb.Preset = Microsoft.DirectX.DirectSound.EffectsEnvironmentPreset.CarpetedHallway
             NewEffectsParameters = FxSuperverb.AllParameters
         End If
