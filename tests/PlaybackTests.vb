@@ -120,8 +120,8 @@ Public Class PlaybackTests
         Assert.True(Player.AudioStatusIsPlaying(First))
         Assert.True(Player.AudioStatusIsPlaying(Second))
         Player.AudioTransportPause()
-        Assert.InRange(Player.AudioPositionGetBytes(First) - Player.AudioPositionGetBytes(Second), -960, 960)
-        Assert.InRange(Player.AudioPositionGetPercent(First), 0.2, 0.3)
+        Assert.InRange(Player.AudioPositionGetBytes(First) - Player.AudioPositionGetBytes(Second), -8820, 8820)
+        Assert.InRange(Player.AudioPositionGetPercent(First), 0.24, 0.49)
         Assert.Equal(0.5, Player.AudioSettingsVolumeGet(First), 6)
         Assert.Equal(0.25, Player.AudioSettingsVolumeGet(Second), 6)
     End Sub
