@@ -132,7 +132,8 @@ EndWithError:
     ''' Loads WaveFileToLoad into a slot and returns its index, or -1 on any failure, including an
     ''' empty path. The first slot whose buffer is Nothing is taken as the free slot. A preferred
     ''' index above that slot is lowered to it, while a preferred index at or below it is used as
-    ''' given. When no slot is free, the object is always appended at the end.
+    ''' given, and a buffer already there is destroyed first. When no slot is free, the object is
+    ''' always appended at the end. A load that fails empties its slot again.
     ''' </summary>
     Public Function AudioObjectCreate( _
                                       ByVal MainFormHandle As IntPtr, _
@@ -144,6 +145,7 @@ EndWithError:
         Dim CountY As Integer
         Dim AudioObjectIndex As Integer
 
+        AudioObjectIndex = -1
         On Error GoTo EndWithError
 
         If dxSndDeviceInit(MainFormHandle, False) Then
@@ -198,6 +200,8 @@ EndWithError:
 
             'Return the current ordinal index for the selected audio object so we don't get confused :)
             AudioObjectIndex = PreferredObjectIndex
+            'Stop and release a buffer that the preferred slot still holds
+            If Not (Me.AudioObjectDestroy(AudioObjectIndex)) Then GoTo EndWithError
 
             CountX = 0
 
@@ -233,9 +237,10 @@ EndWithError:
         End If
 
 ' Any runtime error above also lands here and yields -1, including a failure to create the buffer
-' from the file.
+' from the file. A slot that was being loaded is emptied, so its buffer is released.
 EndWithError:
         On Error GoTo 0
+        If AudioObjectIndex >= 0 Then Me.AudioObjectDestroy(AudioObjectIndex)
         AudioObjectCreate = -1
         Exit Function
     End Function
@@ -512,7 +517,9 @@ EndWithError:
 
         On Error Resume Next
         ' Errors in this method are resumed rather than trapped, so a runtime error in one step
-        ' does not end the loop. Only the explicit False checks lead to EndWithError.
+        ' does not end the loop. A failed stop or reset still lets the buffer and the device be
+        ' released, and then leads to EndWithError.
+        Dim StepFailed As Boolean
         Dim CountX As Integer
         Dim CountY As Integer
         Dim CountHighIndex As Integer
@@ -535,8 +542,8 @@ EndWithError:
 
         For CountHighIndex = CountX To CountY
             'Stop playing the audio sound first
-            If Not (Me.AudioTransportStop(CountHighIndex)) Then GoTo EndWithError
-            If Not (Me.AudioSettingsReset(CountHighIndex)) Then GoTo EndWithError
+            If Not (Me.AudioTransportStop(CountHighIndex)) Then StepFailed = True
+            If Not (Me.AudioSettingsReset(CountHighIndex)) Then StepFailed = True
             ' The buffer is disposed before its reference is cleared, so its resources are
             ' released now rather than at collection. The slot then reads as free to
             ' AudioObjectCreate.
@@ -562,6 +569,7 @@ EndWithError:
             End If
         End If
 
+        If StepFailed Then GoTo EndWithError
         AudioObjectDestroy = True
         Exit Function
 EndWithError:
@@ -1210,7 +1218,7 @@ EndWithError:
         Exit Function
 EndWithError:
         On Error GoTo 0
-        dxSndPanoramaGet = 0.5
+        dxSndPanoramaGet = 0
         Exit Function
     End Function
 
