@@ -76,7 +76,7 @@ Partial Public Class AudioPlayer
         Me.dxFxChainIndexFlanger = 14
         Me.dxFxChainIndexReverb = 15
         Me.dxFxChainIndexSuperverb = 16
-        ReDim Me.dxFxChain(16)
+        ReDim Me.dxFxChain(Me.dxFxChainIndexSuperverb)
         Me.dxFxChain(Me.dxFxChainIndexChorus).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardChorusGuid
         Me.dxFxChain(Me.dxFxChainIndexCompressor).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardCompressorGuid
         Me.dxFxChain(Me.dxFxChainIndexCruncher).GuidEffect = Microsoft.DirectX.DirectSound.DSoundHelper.StandardDistortionGuid
@@ -980,11 +980,9 @@ EndWithError:
     ''' </summary>
     Private Function dxSndPositionSet(ByRef DirectSoundBuffer As Microsoft.DirectX.DirectSound.SecondaryBuffer, Optional ByVal NewPositionPercent As Double = 0) As Boolean
         'Sets the play cursor to the specified value NewPositionPercent between 0 and 1
-        Dim AudioBytesPerSample As Integer
         Dim AudioBytesPosition As Integer
         Dim FxCurrentFormat As AudioPlayer.AudioFormat
 
-        AudioBytesPerSample = 0
         AudioBytesPosition = 0
 
         On Error GoTo EndWithError
@@ -998,8 +996,6 @@ EndWithError:
             If FxCurrentFormat.WaveDuration.WaveDurationBytes <= 0 Then
                 GoTo EndWithError
             Else
-                'Obtain the calculated bytes per sample to ensure that we are not (for example) in the middle of a play sample.
-                AudioBytesPerSample = (FxCurrentFormat.WaveBitrate * FxCurrentFormat.WaveChannels) \ 8
                 'Round the byte position to a multiple of 96 bytes so that it lands on a sample boundary for the common formats
                 AudioBytesPosition = CInt(Math.Round(NewPositionPercent * FxCurrentFormat.WaveDuration.WaveDurationBytes / 96, 0) * 96)
                 If AudioBytesPosition < 0 Then AudioBytesPosition = 0
@@ -1434,10 +1430,6 @@ EndWithError:
 
         'Set the search bounds to the values specified
         MaxCHI = 0
-        TempDouble1 = 0
-        TempDouble2 = 0
-        TempDouble3 = -1
-        ReDim ResetObject(0)
         ' The range here is MaxCHI to CountHighIndex. A negative index keeps 0 to the top slot
         ' (every slot). An index above the top keeps only the top slot.
         If AudioObjectIndex >= 0 Then
@@ -1578,9 +1570,6 @@ EndWithError:
         Dim DoubleFulcrum As Double
         Dim DoubleFactor As Double
         Dim LongCalculatedFo As Integer
-        Dim TempDoubleSpeed As Double
-
-        TempDoubleSpeed = 0
 
         On Error GoTo EndWithError
         'Set the hardware frequency of the specified channel
@@ -1597,7 +1586,6 @@ EndWithError:
             'Scale the buffer's sample rate by the speed factor
             LongCalculatedFo = CInt(Math.Round(DoubleFactor * DoubleFulcrum))
             DirectSoundBuffer.Frequency = LongCalculatedFo
-            TempDoubleSpeed = dxSndSpeedGet(DirectSoundBuffer).WaveSpeedValue
         End If
         dxSndSpeedSet = True
         Exit Function
