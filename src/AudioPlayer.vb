@@ -1419,41 +1419,41 @@ EndWithError:
         Dim CountX As Integer
         Dim CountY As Integer
         Dim CountHighIndex As Integer
-        Dim MaxCHI As Integer
-        Dim TempDouble1 As Double
-        Dim TempDouble2 As Double
-        Dim TempDouble3 As Double
+        Dim CountLowIndex As Integer
+        Dim DoubleSyncLevel As Double
+        Dim DoubleSyncCount As Double
+        Dim ObjectOffset As Integer
         Dim ResetObject() As Boolean
         Dim LoopObject() As Boolean
 
         CountHighIndex = UBound(Me.AudioObjects)
 
         'Set the search bounds to the values specified
-        MaxCHI = 0
-        ' The range here is MaxCHI to CountHighIndex. A negative index keeps 0 to the top slot
+        CountLowIndex = 0
+        ' The range here is CountLowIndex to CountHighIndex. A negative index keeps 0 to the top slot
         ' (every slot). An index above the top keeps only the top slot.
         If AudioObjectIndex >= 0 Then
             If AudioObjectIndex <= CountHighIndex Then
                 'Search only the specified object
-                MaxCHI = AudioObjectIndex
+                CountLowIndex = AudioObjectIndex
                 CountHighIndex = AudioObjectIndex
             Else
                 'Search only the last object
-                MaxCHI = CountHighIndex
+                CountLowIndex = CountHighIndex
             End If
         End If
         ' ResetObject and LoopObject are indexed from 0 for the first selected slot, not by slot
-        ' number. TempDouble3 is the running offset into them.
-        ReDim ResetObject(0 To (CountHighIndex - MaxCHI))
+        ' number. ObjectOffset is the running offset into them.
+        ReDim ResetObject(0 To (CountHighIndex - CountLowIndex))
         ReDim LoopObject(0 To UBound(ResetObject))
-        TempDouble1 = 0
-        TempDouble2 = 0
-        TempDouble3 = -1
+        DoubleSyncLevel = 0
+        DoubleSyncCount = 0
+        ObjectOffset = -1
 
-        For CountX = MaxCHI To CountHighIndex
-            TempDouble3 += 1
-            ResetObject(TempDouble3) = False
-            LoopObject(TempDouble3) = False
+        For CountX = CountLowIndex To CountHighIndex
+            ObjectOffset += 1
+            ResetObject(ObjectOffset) = False
+            LoopObject(ObjectOffset) = False
 
             'Pause the player
             If Me.AudioStatusIsPlaying(CountX) Then
@@ -1461,55 +1461,55 @@ EndWithError:
                     GoTo EndWithError
                 End If
                 'Remember which output device was on to authorize playing after the parameters have changed
-                ResetObject(TempDouble3) = True
+                ResetObject(ObjectOffset) = True
                 ' The loop flag and the position are read after the pause, so the position added
                 ' to the mean is where this object stopped.
-                LoopObject(TempDouble3) = Me.AudioStatusIsLoopEnabled(CountX)
+                LoopObject(ObjectOffset) = Me.AudioStatusIsLoopEnabled(CountX)
                 'Get the level and average it into the mean value for syncing
-                TempDouble1 += Me.AudioPositionGetPercent(CountX)
-                TempDouble2 += 1
+                DoubleSyncLevel += Me.AudioPositionGetPercent(CountX)
+                DoubleSyncCount += 1
             End If
         Next CountX
-        ' Divide only when at least one object was playing; otherwise TempDouble1 stays 0 and
+        ' Divide only when at least one object was playing; otherwise DoubleSyncLevel stays 0 and
         ' becomes the seek target.
-        If TempDouble2 > 0 Then
-            TempDouble1 /= TempDouble2
+        If DoubleSyncCount > 0 Then
+            DoubleSyncLevel /= DoubleSyncCount
         End If
 
-        If TempDouble3 < 0 Then
+        If ObjectOffset < 0 Then
             GoTo EndWithError
         End If
 
         ' Frequencies are changed while the objects are paused. Playback only restarts in the last
         ' loop, after every selected object has been sought.
-        For CountX = MaxCHI To CountHighIndex
+        For CountX = CountLowIndex To CountHighIndex
             If Not (dxSndSpeedSet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, NewSpeedFactor)) Then GoTo EndWithError
             Me.AudioObjects(CountX).WaveFormat = dxSndFormatGet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer)
         Next CountX
 
         ' Every selected object is sought, including those that were not playing, so stopped
         ' objects are also moved to the shared position.
-        For CountY = MaxCHI To CountHighIndex
+        For CountY = CountLowIndex To CountHighIndex
             'Set the new position
-            If Not (Me.AudioPositionSet(CountY, TempDouble1)) Then GoTo EndWithError
+            If Not (Me.AudioPositionSet(CountY, DoubleSyncLevel)) Then GoTo EndWithError
         Next CountY
 
-        TempDouble3 = -1
-        For CountX = MaxCHI To CountHighIndex
-            TempDouble3 += 1
+        ObjectOffset = -1
+        For CountX = CountLowIndex To CountHighIndex
+            ObjectOffset += 1
             ' Only objects that were playing and still report paused are resumed. A seek to byte 0
             ' makes dxSndIsPaused report False, so an object sent to the very start is not
             ' restarted here.
-            If (ResetObject(TempDouble3)) Then
+            If (ResetObject(ObjectOffset)) Then
                 'Continue playing
                 If Me.AudioStatusIsPaused(CountX) Then
-                    If Not (Me.AudioTransportPlay(CountX, LoopObject(TempDouble3))) Then
+                    If Not (Me.AudioTransportPlay(CountX, LoopObject(ObjectOffset))) Then
                         GoTo EndWithError
                     End If
                 End If
             End If
         Next
-        If TempDouble3 < 0 Then
+        If ObjectOffset < 0 Then
             'Entire player tried to sync but could not
             GoTo EndWithError
         End If
@@ -1530,20 +1530,20 @@ EndWithError:
     ''' </summary>
     Private Function dxSndSpeedGet(ByRef DirectSoundBuffer As Microsoft.DirectX.DirectSound.SecondaryBuffer) As AudioPlayer.AudioSpeed
         'Gets the playback speed of the buffer relative to its sample rate, with its limits
-        Dim TempDouble1 As Double
-        Dim TempDouble2 As Double
+        Dim BufferFrequency As Double
+        Dim BufferSampleRate As Double
 
         On Error GoTo EndWithError
         If Not (DirectSoundBuffer Is Nothing) Then
-            TempDouble2 = DirectSoundBuffer.Format.SamplesPerSecond
-            TempDouble1 = DirectSoundBuffer.Frequency
+            BufferSampleRate = DirectSoundBuffer.Format.SamplesPerSecond
+            BufferFrequency = DirectSoundBuffer.Frequency
             ' A zero or negative sample rate would be a divisor below, so it takes the error path,
             ' which reports speed 1 with limits 1 to 1.
-            If TempDouble2 <= 0 Then GoTo EndWithError
-            dxSndSpeedGet.WaveSpeedValue = TempDouble1 / TempDouble2
-            dxSndSpeedGet.WaveSpeedMaximum = 100000 / TempDouble2
+            If BufferSampleRate <= 0 Then GoTo EndWithError
+            dxSndSpeedGet.WaveSpeedValue = BufferFrequency / BufferSampleRate
+            dxSndSpeedGet.WaveSpeedMaximum = 100000 / BufferSampleRate
             If dxSndSpeedGet.WaveSpeedMaximum < 1 Then dxSndSpeedGet.WaveSpeedMaximum = 1
-            dxSndSpeedGet.WaveSpeedMinimum = 100 / TempDouble2
+            dxSndSpeedGet.WaveSpeedMinimum = 100 / BufferSampleRate
             If dxSndSpeedGet.WaveSpeedMinimum > 1 Then dxSndSpeedGet.WaveSpeedMinimum = 1
         Else : GoTo EndWithError
         End If
@@ -1567,9 +1567,9 @@ EndWithError:
         Dim FxCurrentSpeed As AudioPlayer.AudioSpeed
         Dim DoubleMax As Double
         Dim DoubleMin As Double
-        Dim DoubleFulcrum As Double
+        Dim DoubleSampleRate As Double
         Dim DoubleFactor As Double
-        Dim LongCalculatedFo As Integer
+        Dim CalculatedFrequency As Integer
 
         On Error GoTo EndWithError
         'Set the hardware frequency of the specified channel
@@ -1577,15 +1577,15 @@ EndWithError:
         If Not (DirectSoundBuffer Is Nothing) Then
             DoubleMax = FxCurrentSpeed.WaveSpeedMaximum
             DoubleMin = FxCurrentSpeed.WaveSpeedMinimum
-            DoubleFulcrum = DirectSoundBuffer.Format.SamplesPerSecond
-            LongCalculatedFo = 0
+            DoubleSampleRate = DirectSoundBuffer.Format.SamplesPerSecond
+            CalculatedFrequency = 0
             'Test the extremes first
             DoubleFactor = NewFactor
             If DoubleFactor > DoubleMax Then DoubleFactor = DoubleMax
             If DoubleFactor < DoubleMin Then DoubleFactor = DoubleMin
             'Scale the buffer's sample rate by the speed factor
-            LongCalculatedFo = CInt(Math.Round(DoubleFactor * DoubleFulcrum))
-            DirectSoundBuffer.Frequency = LongCalculatedFo
+            CalculatedFrequency = CInt(Math.Round(DoubleFactor * DoubleSampleRate))
+            DirectSoundBuffer.Frequency = CalculatedFrequency
         End If
         dxSndSpeedSet = True
         Exit Function
@@ -1781,34 +1781,34 @@ EndWithError:
         'This function ensures that all of the loaded wave files are configured to play at exactly the same time.
         Dim CountX As Integer
         Dim CountY As Integer
-        Dim CountHighIndex As Integer
-        Dim SeekEnabled() As Boolean
-        Dim PauseEnabled() As Boolean
+        Dim CountLowIndex As Integer
+        Dim ResetObject() As Boolean
+        Dim LoopObject() As Boolean
         Dim DoubleSyncLevel As Double
-        Dim DoubleDivision1 As Double
-        Dim DoubleDivision2 As Double
+        Dim DoubleSyncSum As Double
+        Dim DoubleSyncCount As Double
         Dim DoubleSyncArray() As Double
         Dim DoubleVolumeArray() As Double
 
         On Error GoTo EndWithError
         CountY = UBound(Me.AudioObjects)
-        CountHighIndex = 0
-        ' SeekEnabled records whether a slot was playing, and PauseEnabled records its loop flag.
+        CountLowIndex = 0
+        ' ResetObject records whether a slot was playing, and LoopObject records its loop flag.
         ' Both are handed back to dxSndPlay when playback restarts.
-        ReDim SeekEnabled(CountY)
-        ReDim PauseEnabled(CountY)
+        ReDim ResetObject(CountY)
+        ReDim LoopObject(CountY)
         ReDim DoubleSyncArray(CountY)
         ReDim DoubleVolumeArray(CountY)
 
-        For CountX = CountHighIndex To CountY
-            SeekEnabled(CountX) = False
+        For CountX = CountLowIndex To CountY
+            ResetObject(CountX) = False
             If dxSndIsLoopEnabled(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer) Then
-                PauseEnabled(CountX) = True
+                LoopObject(CountX) = True
             Else
-                PauseEnabled(CountX) = False
+                LoopObject(CountX) = False
             End If
             If (dxSndIsPlaying(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer)) Then
-                SeekEnabled(CountX) = True
+                ResetObject(CountX) = True
                 ' The level is captured as a 0 to 1 fraction before muting, and the final loop
                 ' converts it back to buffer units.
                 DoubleVolumeArray(CountX) = dxSndVolumeGet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer)
@@ -1818,7 +1818,7 @@ EndWithError:
                 ' seek below.
                 DoubleSyncArray(CountX) = dxSndPositionGet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer).WavePositionPercent
             Else
-                SeekEnabled(CountX) = False
+                ResetObject(CountX) = False
                 DoubleVolumeArray(CountX) = dxSndVolumeGet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer)
                 dxSndVolumeSet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, 0)
                 DoubleSyncArray(CountX) = dxSndPositionGet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer).WavePositionPercent
@@ -1826,41 +1826,41 @@ EndWithError:
         Next CountX
 
         'Get the average of the syncable audio streams
-        DoubleDivision1 = 0.0
-        DoubleDivision2 = 0.0
+        DoubleSyncSum = 0.0
+        DoubleSyncCount = 0.0
         ' Every slot counts in the average, including stopped ones and empty slots, which report 0
         ' through the dxSndPositionGet error path.
-        For CountX = CountHighIndex To CountY
-            DoubleDivision1 += DoubleSyncArray(CountX)
-            DoubleDivision2 += 1.0
+        For CountX = CountLowIndex To CountY
+            DoubleSyncSum += DoubleSyncArray(CountX)
+            DoubleSyncCount += 1.0
         Next CountX
-        If DoubleDivision2 > 0.0 Then
+        If DoubleSyncCount > 0.0 Then
             ' The mean is rounded to four decimals of a percentage. A mean of 0.123456789 becomes
             ' 12.3457 / 100 = 0.123457.
-            DoubleSyncLevel = Math.Round(100.0 * (DoubleDivision1 / DoubleDivision2), 4) / 100.0
+            DoubleSyncLevel = Math.Round(100.0 * (DoubleSyncSum / DoubleSyncCount), 4) / 100.0
 
             'Mute all of the audio streams
-            For CountX = CountHighIndex To CountY
+            For CountX = CountLowIndex To CountY
                 ' Mutes again across the whole range, so every slot is silent before any seek or
                 ' restart.
                 dxSndVolumeSet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, 0)
             Next CountX
 
             'Set the new seek position for all of the audio streams
-            For CountX = CountHighIndex To CountY
+            For CountX = CountLowIndex To CountY
                 ' Slots that were not playing are moved too, but stay stopped.
                 dxSndPositionSet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, DoubleSyncLevel)
             Next CountX
 
             'Resume playing the audio streams in reverse order
-            For CountX = CountY To CountHighIndex Step -1
-                If SeekEnabled(CountX) Then
-                    dxSndPlay(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, PauseEnabled(CountX))
+            For CountX = CountY To CountLowIndex Step -1
+                If ResetObject(CountX) Then
+                    dxSndPlay(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, LoopObject(CountX))
                 End If
             Next CountX
 
             'Restore the volume between all of the audio objects
-            For CountX = CountHighIndex To CountY
+            For CountX = CountLowIndex To CountY
                 ' Volumes are restored only after every playing slot has restarted, so the
                 ' restarts happen while muted.
                 dxSndVolumeSet(Me.AudioObjects(CountX).WaveBuffer.WaveSecondaryBuffer, DoubleVolumeArray(CountX))
