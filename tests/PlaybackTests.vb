@@ -1,5 +1,5 @@
 ''' <summary>
-''' The playback jobs of AudioPlayer on one-second 16-bit stereo 44100 Hz waves (176400 bytes).
+''' The playback functions of AudioPlayer on one-second 16-bit stereo 44100 Hz waves (176400 bytes).
 ''' </summary>
 Public Class PlaybackTests
     Private ReadOnly Player As New AudioPlayer
